@@ -31,11 +31,12 @@ Public Module Site
         Do
             Dim context As HttpListenerContext = listener.GetContext()
             Dim url As New Uri(context.Request.RawUrl)
-            Dim body As Byte() = Nothing
+            Dim local As String = Path.Combine(Folder, "site", url.Host & url.AbsolutePath)
+            Dim body As Byte()
             If url.Host = "www.soku.com" AndAlso url.AbsolutePath.StartsWith("/search_video/q_") Then
                 body = Encoding.UTF8.GetBytes(Search(Uri.UnescapeDataString(url.AbsolutePath.Substring(16))))
-            ElseIf File.Exists(Path.Combine(Folder, "site", url.Host & url.AbsolutePath)) Then
-                body = File.ReadAllBytes(Path.Combine(Folder, "site", url.Host & url.AbsolutePath))
+            ElseIf File.Exists(local) Then
+                body = File.ReadAllBytes(local)
             Else
                 context.Response.StatusCode = 404
                 body = {}
@@ -58,8 +59,9 @@ Public Module Site
             items.AppendFormat("<div class=""item""><a title=""{0}"">{0}</a><span class=""base_pub"">{1}</span>", f(0), f(1))
             If f(2).Contains("=") Then
                 For Each source As String In f.Skip(2)
-                    Dim links As String() = source.Split("="c)(1).Split(" "c)
-                    items.Append("<div class=""group1"">" & source.Split("="c)(0))
+                    Dim parts As String() = source.Split("="c)
+                    Dim links As String() = parts(1).Split(" "c)
+                    items.Append("<div class=""group1"">" & parts(0))
                     For i As Integer = 0 To links.Length - 1
                         items.AppendFormat(" <a href=""{0}?from=soku"">{1}</a>", links(i), i + 1)
                     Next
