@@ -59,16 +59,18 @@ Public Class Form1
     Private Sub SearchKey(ByVal Keystr As String)
         ' GetHtml returns "" on any error, so a failed request looks the same as a page with no
         ' results.
-        Dim sr As String = GetHtml("http://www.soku.com/search_video/q_" & Keystr.Trim, 30, "UTF-8")
+        Dim sr As String = GetHtml("http://www.soku.com/search_video/q_" & Uri.EscapeDataString(Keystr.Trim), 30, "UTF-8")
         If Regex.IsMatch(sr, "sk-express.*?dir end", RegexOptions.Singleline Or RegexOptions.IgnoreCase) Then
             Dim srTV As String = Regex.Match(sr, "sk-express.*?dir end", RegexOptions.Singleline Or RegexOptions.IgnoreCase).Value
             ' Rows are cleared only after a result slice is found, so a failed or empty search
-            ' keeps the previous list and tree.
-            ds.Tables("TV").Rows.Clear()
-            ds.Tables("Movie").Rows.Clear()
+            ' keeps the previous list and tree. One search at a time clears, fills and shows ds.
+            SyncLock ds
+                ds.Tables("TV").Rows.Clear()
+                ds.Tables("Movie").Rows.Clear()
 
-            GetYouku(srTV)
-            SetToTreeView(ds)
+                GetYouku(srTV)
+                SetToTreeView(ds)
+            End SyncLock
         End If
     End Sub
     Private Sub GetYouku(ByVal TVstr As String)
@@ -96,7 +98,7 @@ Public Class Form1
                 ' Group 1 is the http link cut before the lookahead characters; group 2 is the
                 ' digits inside the anchor, used as the episode number and empty when there are
                 ' none. Each match adds one TV row (Name, Num, Url).
-                Dim smALink As MatchCollection = Regex.Matches(Inner, "(http://.*?(?=\?|""""|'|&)).*?>(\d*)</a>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
+                Dim smALink As MatchCollection = Regex.Matches(Inner, "(http://.*?(?=\?|""|'|&)).*?>(\d*)</a>", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
                 For i As Integer = 0 To smALink.Count - 1
                     ds.Tables("TV").Rows.Add(PName, smALink(i).Groups(2).Value, smALink(i).Groups(1).Value)
                 Next
@@ -158,13 +160,14 @@ Public Class Form1
             ' Tout is in seconds, so the default 30 gives a 30000 ms timeout.
             request.Timeout = Tout * 1000
             request.Method = "GET"
-            Dim resp As HttpWebResponse = request.GetResponse()
-            ' Code must be a name Encoding.GetEncoding accepts; an unknown name throws and is
-            ' caught below, returning "".
-            Dim sr As New StreamReader(resp.GetResponseStream(), Encoding.GetEncoding(Code))
-            Dim str As String = sr.ReadToEnd
-            resp.Close()
-            Return str
+            Using resp As HttpWebResponse = request.GetResponse()
+                ' Code must be a name Encoding.GetEncoding accepts; an unknown name throws and is
+                ' caught below, returning "".
+                Dim sr As New StreamReader(resp.GetResponseStream(), Encoding.GetEncoding(Code))
+                Dim str As String = sr.ReadToEnd
+                resp.Close()
+                Return str
+            End Using
         Catch ex As Exception
             Return ""
         End Try
@@ -219,13 +222,13 @@ Public Class Form1
         ' The timestamp query makes each ad URL differ from one second to the next.
         ShowAD(adtime, adurl & "?" & Now.ToString)
         Dim Code As String = GetPlayHtml(PlayUrl)
-        ' The player is reset to a blank page and given a short wait so that Document.Body exists
-        ' before the embed markup is written into it.
+        ' The player is reset to a blank page and given a short wait; the embed markup is written
+        ' only if Document.Body exists by then.
         WebBrowser1.Invoke(New EventHandler(Sub() WebBrowser1.Navigate("about:blank")))
         Threading.Thread.Sleep(200)
         Application.DoEvents()
-        WebBrowser1.Invoke(New EventHandler(Sub() WebBrowser1.Document.Body.Style = "margin:0; padding:0"))
-        WebBrowser1.Invoke(New EventHandler(Sub() WebBrowser1.Document.Body.InnerHtml = Code))
+        WebBrowser1.Invoke(New EventHandler(Sub() If WebBrowser1.Document IsNot Nothing AndAlso WebBrowser1.Document.Body IsNot Nothing Then WebBrowser1.Document.Body.Style = "margin:0; padding:0"))
+        WebBrowser1.Invoke(New EventHandler(Sub() If WebBrowser1.Document IsNot Nothing AndAlso WebBrowser1.Document.Body IsNot Nothing Then WebBrowser1.Document.Body.InnerHtml = Code))
     End Sub
 
     Private Sub Play2(ByVal PlayUrl As String)
@@ -273,7 +276,7 @@ Public Class Form1
     End Sub
 
     Private Sub WebBrowser1_NewWindow(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles WebBrowser1.NewWindow
-        If WebBrowser1.Url.ToString <> adurl Then
+        If WebBrowser1.Url.GetLeftPart(UriPartial.Path) <> adurl Then
             e.Cancel = True
         End If
     End Sub

@@ -49,7 +49,7 @@ Public Module Site
     ''' <summary>
     ''' The entries of catalogue.txt whose name holds the keyword. A line is NAME|YEAR|LINK for a
     ''' film (an empty link gives a film with none), or NAME|YEAR|SOURCE=LINK LINK ...|... for a
-    ''' series, one field a source with its episodes in order.
+    ''' series, one field a source with its episodes in order, each link written as it is given.
     ''' </summary>
     Private Function Search(ByVal keyword As String) As String
         Dim items As New StringBuilder
@@ -59,11 +59,11 @@ Public Module Site
             items.AppendFormat("<div class=""item""><a title=""{0}"">{0}</a><span class=""base_pub"">{1}</span>", f(0), f(1))
             If f(2).Contains("=") Then
                 For Each source As String In f.Skip(2)
-                    Dim parts As String() = source.Split("="c)
+                    Dim parts As String() = source.Split({"="c}, 2)
                     Dim links As String() = parts(1).Split(" "c)
                     items.Append("<div class=""group1"">" & parts(0))
                     For i As Integer = 0 To links.Length - 1
-                        items.AppendFormat(" <a href=""{0}?from=soku"">{1}</a>", links(i), i + 1)
+                        items.AppendFormat(" <a href=""{0}"">{1}</a>", links(i), i + 1)
                     Next
                     items.Append("</div><div class=""clear""></div>")
                 Next

@@ -86,8 +86,11 @@ Public Class Form1Tests
     <Fact>
     Public Sub Search_FillsTreeWithFilmsAndEachSeriesOnce()
         form.TextBox1.Text = "龙"
+        ' Enter pressed twice quickly: the two searches must not mix their rows or nodes.
+        Raise(form.TextBox1, "OnKeyUp", New KeyEventArgs(Keys.Enter))
         Raise(form.TextBox1, "OnKeyUp", New KeyEventArgs(Keys.Enter))
         Assert.True(WaitFor(Function() form.TabControl1.SelectedTab Is form.TabPage2))
+        WaitFor(Function() False, 1)
         Dim names As String() = form.TreeView1.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray
         ' 龙门客栈 has no link and is dropped; 大话西游 does not hold the keyword.
         Assert.Equal({"龙门飞甲 2011", "龙骑士 2012", "龙之谷 2014", "龙虎门 2006", "龙城 2010", "神龙侠侣 2006", "龙's 家 2013"}, names)
@@ -97,7 +100,8 @@ Public Class Form1Tests
         Assert.Null(series.Tag)
         Assert.Equal({"第 1 集", "第 2 集", "第 3 集"}, series.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         Assert.Equal("http://v.youku.com/v_show/id_XMTI0.html", series.Nodes(1).Tag)
-        Assert.Equal(2, form.TreeView1.Nodes(6).Nodes.Count)
+        ' Its episode links have no query part: each ends at its closing quote.
+        Assert.Equal({"http://v.qq.com/cover/x/a1.html", "http://v.qq.com/cover/x/a2.html"}, form.TreeView1.Nodes(6).Nodes.Cast(Of TreeNode).Select(Function(n) n.Tag))
     End Sub
 
     <Fact>
@@ -121,5 +125,8 @@ Public Class Form1Tests
         Assert.Contains("sohu.com/1357/v.swf&topBar=1&autoplay=true&plid=2468&", Member("GetPlayHtml", "http://tv.sohu.com/20140101/n1.shtml"))
         Assert.Contains("swfPlayer.swf?id=2031&", Member("GetPlayHtml", "http://www.letv.com/ptv/vplay/2031.html"))
         Assert.Equal("", Member("GetPlayHtml", "http://www.example.org/v/1.html"))
+        ' Mono's player never gets a document: playing ends without writing the markup, and no error.
+        Member("Play1", "http://v.qq.com/cover/x/a1.html")
+        Assert.Null(form.WebBrowser1.Document)
     End Sub
 End Class
