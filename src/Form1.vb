@@ -165,7 +165,6 @@ Public Class Form1
                 ' caught below, returning "".
                 Dim sr As New StreamReader(resp.GetResponseStream(), Encoding.GetEncoding(Code))
                 Dim str As String = sr.ReadToEnd
-                resp.Close()
                 Return str
             End Using
         Catch ex As Exception
