@@ -164,8 +164,7 @@ Public Class Form1
                 ' Code must be a name Encoding.GetEncoding accepts; an unknown name throws and is
                 ' caught below, returning "".
                 Dim sr As New StreamReader(resp.GetResponseStream(), Encoding.GetEncoding(Code))
-                Dim str As String = sr.ReadToEnd
-                Return str
+                Return sr.ReadToEnd
             End Using
         Catch ex As Exception
             Return ""
