@@ -171,7 +171,6 @@ Public Class Form1
         End Try
     End Function
     Private Function GetPlayHtml(ByVal Url As String) As String
-        Dim PlayCode As String = ""
         ' Hosts are tested in this order and the first substring found wins; a URL matching none
         ' returns "". Every extracted id is HTML-encoded before it goes into an attribute value.
         If InStr(Url, "youku.com") > 0 Then
@@ -202,7 +201,7 @@ Public Class Form1
             Dim vid As String = Regex.Match(Url, "\d+", RegexOptions.IgnoreCase).Value
             Return String.Format(Player_letv, WebUtility.HtmlEncode(vid))
         End If
-        Return PlayCode
+        Return ""
     End Function
     Private Sub TreeView1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseClick
         Application.DoEvents()
