@@ -250,7 +250,7 @@ Public Class Form1
         If (e.State And TreeNodeStates.Selected) <> 0 Then
             e.Graphics.FillRectangle(Brushes.DodgerBlue, e.Node.Bounds)
             Dim nodeFont As Font = e.Node.NodeFont
-            If (nodeFont Is Nothing) Then nodeFont = (DirectCast(sender, TreeView)).Font
+            If nodeFont Is Nothing Then nodeFont = DirectCast(sender, TreeView).Font
             e.Graphics.DrawString(e.Node.Text, nodeFont, _
                 Brushes.White, Rectangle.Inflate(e.Bounds, 2, 0))
         Else
